@@ -16,6 +16,15 @@ Partial Friend NotInheritable Class MySettings
             Return defaultInstance
         End Get
     End Property
+
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Configuration.DefaultSettingValueAttribute("http://glyphs.example/imagetextfine/WordProcess.ashx?")> _
+    Public ReadOnly Property GlyphServiceUrl() As String
+        Get
+            Return CType(Me("GlyphServiceUrl"), String)
+        End Get
+    End Property
 End Class
 
 

@@ -17,7 +17,7 @@ Partial Public NotInheritable Class ThisAddIn
     Private AdjustPicBtn As Microsoft.Office.Core.CommandBarButton
 
 
-    Private url As String = "http://glyphs.example/imagetextfine/WordProcess.ashx?"
+    Private url As String = MySettings.Default.GlyphServiceUrl
 
 
 #Region "這是 VSTO 所產生的可生成程式碼，請透過程式碼編輯器修改或加入方法"
@@ -152,6 +152,21 @@ Private DataHost As Global.Microsoft.VisualStudio.Tools.Applications.Runtime.ICa
 
     Private Sub ThisAddIn_Shutdown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shutdown
 
+    End Sub
+
+    Private Sub AddToolbar()
+        '加入工具列與調整圖片按鈕
+
+        commandBar = Me.Application.CommandBars.Add("AdjustPic", MsoBarPosition.msoBarTop, False, True)
+
+        AdjustPicBtn = CType(commandBar.Controls.Add(MsoControlType.msoControlButton, , , , True), Microsoft.Office.Core.CommandBarButton)
+        AdjustPicBtn.Caption = "Adjust Pictures"
+        AdjustPicBtn.Tag = "AdjustPicBtn"
+        AdjustPicBtn.Style = MsoButtonStyle.msoButtonIconAndCaption
+        AdjustPicBtn.Picture = getImage()
+        AddHandler AdjustPicBtn.Click, AddressOf AdjustPicBtnClick
+
+        commandBar.Visible = True
     End Sub
 
     ''' <summary>

@@ -22,7 +22,7 @@ Namespace Microsoft.VisualStudio.Tools.Applications.Runtime
     End Interface
 
     Public Interface IHostItemProvider
-        Function GetHostObject(ByVal primaryType As String, ByVal primaryCookie As String, ByRef hostObject As Object) As Integer
+        Sub GetHostObject(ByVal primaryType As String, ByVal primaryCookie As String, ByRef hostObject As Object)
     End Interface
 
     Public Interface ICachedDataProvider
@@ -48,10 +48,9 @@ Namespace Microsoft.VisualStudio.Tools.Applications.Runtime
             Return If(serviceType Is GetType(IHostItemProvider), Me, Nothing)
         End Function
 
-        Public Function GetHostObject(ByVal primaryType As String, ByVal primaryCookie As String, ByRef hostObject As Object) As Integer Implements IHostItemProvider.GetHostObject
+        Public Sub GetHostObject(ByVal primaryType As String, ByVal primaryCookie As String, ByRef hostObject As Object) Implements IHostItemProvider.GetHostObject
             If primaryType = "Microsoft.Office.Interop.Word.Application" Then hostObject = Word
-            Return 0
-        End Function
+        End Sub
 
         ''' <summary>Constructs the assembly's startup class and calls the three IStartup steps.</summary>
         Public Function LoadAddIn(ByVal AddInAssembly As System.Reflection.Assembly) As IStartup

@@ -42,7 +42,7 @@ Public Class GlyphServer
     Private Shared Function Draw(ByVal Text As String, ByVal Size As Single, ByVal Style As String) As Byte()
         If String.IsNullOrEmpty(Text) Then Throw New ArgumentException("no text")
         Dim Family As FontFamily = If(Style = "ming", FontFamily.GenericSerif, If(Style = "kai", FontFamily.GenericSansSerif, FontFamily.GenericMonospace))
-        Using Face As New Font(Family, Size), Measure As Graphics = Graphics.FromImage(New Bitmap(1, 1))
+        Using Face As New Font(Family, Size), Scratch As New Bitmap(1, 1), Measure As Graphics = Graphics.FromImage(Scratch)
             Dim Needed As SizeF = Measure.MeasureString(Text, Face)
             Using Picture As New Bitmap(CInt(Math.Ceiling(Needed.Width)), CInt(Math.Ceiling(Needed.Height))), Pen As Graphics = Graphics.FromImage(Picture), Stream As New MemoryStream
                 Pen.Clear(Color.White)

@@ -230,7 +230,7 @@ Private DataHost As Global.Microsoft.VisualStudio.Tools.Applications.Runtime.ICa
 
         Dim stringBuilder As New StringBuilder
 
-        Dim TextValue As String = "text=" + FontCode
+        Dim TextValue As String = "text=" + Uri.EscapeDataString(FontCode)
         FontSizeValue = "&size=" + FontSize.ToString
         FontStyleValue = "&font=" + GetFontName(FontName)
 
@@ -256,7 +256,8 @@ Private DataHost As Global.Microsoft.VisualStudio.Tools.Applications.Runtime.ICa
         ' With only an insertion point, every tagged picture in the document is processed.
         ' Otherwise only pictures inside the selection are processed.
         If Globals.ThisAddIn.Application.Selection.Type = WdSelectionType.wdSelectionIP Then
-            For Each desILS In Globals.ThisAddIn.Application.ActiveDocument.InlineShapes
+            ' The loop adds and deletes shapes, so it walks a copy of the collection.
+            For Each desILS In Globals.ThisAddIn.Application.ActiveDocument.InlineShapes.Cast(Of Microsoft.Office.Interop.Word.InlineShape).ToArray()
                 If desILS.AlternativeText.StartsWith("&") And desILS.AlternativeText.EndsWith(";") Then
                     ' Size and font name come from the range holding the picture, so the new glyph
                     ' matches the formatting around it.
@@ -274,7 +275,7 @@ Private DataHost As Global.Microsoft.VisualStudio.Tools.Applications.Runtime.ICa
                 End If
             Next
         Else
-            For Each desILS In Globals.ThisAddIn.Application.Selection.InlineShapes
+            For Each desILS In Globals.ThisAddIn.Application.Selection.InlineShapes.Cast(Of Microsoft.Office.Interop.Word.InlineShape).ToArray()
                 If desILS.AlternativeText.StartsWith("&") And desILS.AlternativeText.EndsWith(";") Then
                     ImgUrl = GetImageUrl(GetFontCode(desILS.AlternativeText), desILS.Range.Font.Size, desILS.Range.Font.Name)
                     Globals.ThisAddIn.Application.ActiveDocument.InlineShapes.AddPicture(ImgUrl, False, True, desILS.Range).AlternativeText = desILS.AlternativeText

@@ -54,9 +54,9 @@ Namespace Microsoft.Office.Interop.Word
 
         Friend ReadOnly Items As New List(Of InlineShape)
 
-        ''' <summary>Walks a copy, so shapes may be added and deleted while it runs.</summary>
+        ''' <summary>Walks the live collection: adding or deleting a shape while it runs throws.</summary>
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Items.ToArray().GetEnumerator()
+            Return Items.GetEnumerator()
         End Function
 
         ''' <summary>For the host: a placeholder picture in a paragraph of its own.</summary>

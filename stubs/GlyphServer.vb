@@ -31,7 +31,7 @@ Public Class GlyphServer
                 Context.Response.ContentType = "image/png"
                 Context.Response.OutputStream.Write(Png, 0, Png.Length)
             Catch ex As Exception
-                Context.Response.StatusCode = 400
+                Context.Response.StatusCode = HttpStatusCode.BadRequest
             End Try
             Context.Response.Close()
         Loop
@@ -44,9 +44,9 @@ Public Class GlyphServer
         Dim Family As FontFamily = If(Style = "ming", FontFamily.GenericSerif, If(Style = "kai", FontFamily.GenericSansSerif, FontFamily.GenericMonospace))
         Using Face As New Font(Family, Size), Scratch As New Bitmap(1, 1), Measure As Graphics = Graphics.FromImage(Scratch)
             Dim Needed As SizeF = Measure.MeasureString(Text, Face)
-            Using Picture As New Bitmap(CInt(Math.Ceiling(Needed.Width)), CInt(Math.Ceiling(Needed.Height))), Pen As Graphics = Graphics.FromImage(Picture), Stream As New MemoryStream
-                Pen.Clear(Color.White)
-                Pen.DrawString(Text, Face, Brushes.Black, 0, 0)
+            Using Picture As New Bitmap(CInt(Math.Ceiling(Needed.Width)), CInt(Math.Ceiling(Needed.Height))), Canvas As Graphics = Graphics.FromImage(Picture), Stream As New MemoryStream
+                Canvas.Clear(Color.White)
+                Canvas.DrawString(Text, Face, Brushes.Black, 0, 0)
                 Picture.Save(Stream, Imaging.ImageFormat.Png)
                 Return Stream.ToArray()
             End Using

@@ -33,13 +33,13 @@ Module Program
         Button.Execute()
 
         For Each Shape As InlineShape In Word.ActiveDocument.InlineShapes
-            Dim Size As String = "placeholder"
+            Dim Description As String = "placeholder"
             If Shape.PictureData IsNot Nothing Then
                 Using Picture As New Drawing.Bitmap(New IO.MemoryStream(Shape.PictureData))
-                    Size = Picture.Width & "x" & Picture.Height & " px from " & Shape.SourceFullName
+                    Description = Picture.Width & "x" & Picture.Height & " px from " & Shape.SourceFullName
                 End Using
             End If
-            Console.WriteLine("{0} ({1} {2}): {3}, {4}", Shape.AlternativeText, Shape.Range.Font.Name, Shape.Range.Font.Size, Size, Shape.Range.Paragraphs.BaseLineAlignment)
+            Console.WriteLine("{0} ({1} {2}): {3}, {4}", Shape.AlternativeText, Shape.Range.Font.Name, Shape.Range.Font.Size, Description, Shape.Range.Paragraphs.BaseLineAlignment)
         Next
         Console.WriteLine("cursor {0}, screen updating {1}", Word.System.Cursor, Word.ScreenUpdating)
         AddIn.OnShutdown()

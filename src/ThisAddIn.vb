@@ -224,7 +224,6 @@ Private DataHost As Global.Microsoft.VisualStudio.Tools.Applications.Runtime.ICa
     Public Function GetImageUrl(ByVal FontCode As String, ByVal FontSize As Integer, ByVal FontName As String) As String
         '返回圖片地址
 
-        Dim ImageUrl As String = Nothing
         Dim FontSizeValue As String
         Dim FontStyleValue As String
 
@@ -236,10 +235,7 @@ Private DataHost As Global.Microsoft.VisualStudio.Tools.Applications.Runtime.ICa
 
         stringBuilder.Append(url).Append(TextValue).Append(FontSizeValue).Append(FontStyleValue)
 
-        ImageUrl = stringBuilder.ToString
-        stringBuilder.Length = 0
-
-        Return ImageUrl
+        Return stringBuilder.ToString
     End Function
 
     'Adjust Pic Button
